@@ -1,0 +1,42 @@
+Imports System.Data.OracleClient
+
+Namespace clsSYSTM
+
+   ''' <summary>The system master (SYSTM): a company's first month of the fiscal year and closing day.</summary>
+   Public Class mclsSYSTM
+
+      ''' <summary>One system row.</summary>
+      Public Structure システム項目
+         Public mintKAISYA As Integer
+         Public mintHAJIME As Integer
+         Public mintSIME As Integer
+      End Structure
+
+      Public mcnnMate As OracleConnection
+      Public mobjcommDB As clsCommDB.mclsCommDB
+
+      Public mudtSYSTM(0) As システム項目
+
+      ''' <summary>Empties mudtSYSTM(0).</summary>
+      Public Sub subシステム_Clear_All()
+         ReDim mudtSYSTM(0)
+      End Sub
+
+      ''' <summary>Fills mudtSYSTM(0) from its key mintKAISYA; False when there is no such row.</summary>
+      Public Function fncシステム_get() As Boolean
+         Using cmd As New OracleCommand("SELECT COALESCE(HAJIME, 0) AS HAJIME, COALESCE(SIME, 0) AS SIME FROM SYSTM WHERE KAISYA = :KAISYA", mcnnMate)
+            cmd.Parameters.AddWithValue("KAISYA", mudtSYSTM(0).mintKAISYA)
+            Using rdr As OracleDataReader = cmd.ExecuteReader()
+               If rdr.Read() Then
+                  mudtSYSTM(0).mintHAJIME = CInt(rdr("HAJIME"))
+                  mudtSYSTM(0).mintSIME = CInt(rdr("SIME"))
+                  Return True
+               End If
+            End Using
+         End Using
+         Return False
+      End Function
+
+   End Class
+
+End Namespace
