@@ -463,6 +463,7 @@ Public Class mFrmMT2145
 
       ' ShowDialog blocks until the dialog closes. Closing this form then runs FormClosed.
       gFrmプリント範囲.ShowDialog()
+      Me.Enabled = True        'Mono closes no disabled form
       Me.Close()
 
    End Sub
