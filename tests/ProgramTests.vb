@@ -55,6 +55,7 @@ Public Class ProgramTests
       Assert.Contains("りんごジュース", strSeen)
       Assert.Contains("本店", strSeen)
       Assert.Contains("店舗合計", strSeen)
+      Assert.Matches("商品: +0000000000000 +～ +9999999999999", strSeen)
       Assert.Matches("150 +3 +300 +450 +150", strSeen)
       Assert.Matches("300 +4 +800 +1,200 +400", strSeen)
    End Sub
