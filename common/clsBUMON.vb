@@ -25,17 +25,10 @@ Namespace clsBUMON
       ''' <summary>Reads the department mintKaisya / mintCd into mstrBumon_Name; False when there is none.</summary>
       Public Function fncBumon_Check() As Boolean
          mstrBumon_Name = ""
-         Using cmd As New OracleCommand("SELECT NAME FROM BUMON WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mintKaisya)
-            cmd.Parameters.AddWithValue("CD", mintCd)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mstrBumon_Name = rdr("NAME").ToString()
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME FROM BUMON WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", mintKaisya, "CD", mintCd)
+         If row Is Nothing Then Return False
+         mstrBumon_Name = row("NAME").ToString()
+         Return True
       End Function
 
       ''' <summary>Empties mudtBUMON(0).</summary>
@@ -46,18 +39,11 @@ Namespace clsBUMON
 
       ''' <summary>Fills mudtBUMON(0) from its keys mintKAISYA / mintCD; False when there is no such row.</summary>
       Public Function fnc部門_get() As Boolean
-         Using cmd As New OracleCommand("SELECT NAME, COALESCE(GRUP, 0) AS GRUP FROM BUMON WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mudtBUMON(0).mintKAISYA)
-            cmd.Parameters.AddWithValue("CD", mudtBUMON(0).mintCD)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mudtBUMON(0).mstrNAME = rdr("NAME").ToString()
-                  mudtBUMON(0).mintGRUP = CInt(rdr("GRUP"))
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME, COALESCE(GRUP, 0) AS GRUP FROM BUMON WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", mudtBUMON(0).mintKAISYA, "CD", mudtBUMON(0).mintCD)
+         If row Is Nothing Then Return False
+         mudtBUMON(0).mstrNAME = row("NAME").ToString()
+         mudtBUMON(0).mintGRUP = CInt(row("GRUP"))
+         Return True
       End Function
 
    End Class

@@ -25,17 +25,10 @@ Namespace clsBUNRI
       ''' <summary>Reads the category mintKAISYA / mintCD into mstrBUNRI_Name; False when there is none.</summary>
       Public Function fncBUNRI_Check() As Boolean
          mstrBUNRI_Name = ""
-         Using cmd As New OracleCommand("SELECT NAME FROM BUNRI WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mintKAISYA)
-            cmd.Parameters.AddWithValue("CD", mintCD)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mstrBUNRI_Name = rdr("NAME").ToString()
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME FROM BUNRI WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", mintKAISYA, "CD", mintCD)
+         If row Is Nothing Then Return False
+         mstrBUNRI_Name = row("NAME").ToString()
+         Return True
       End Function
 
       ''' <summary>Empties mudtBUNRI(0).</summary>
@@ -46,18 +39,11 @@ Namespace clsBUNRI
 
       ''' <summary>Fills mudtBUNRI(0) from its keys mintKAISYA / mintCD; False when there is no such row.</summary>
       Public Function fnc分類_get() As Boolean
-         Using cmd As New OracleCommand("SELECT NAME, COALESCE(GRUP, 0) AS GRUP FROM BUNRI WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mudtBUNRI(0).mintKAISYA)
-            cmd.Parameters.AddWithValue("CD", mudtBUNRI(0).mintCD)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mudtBUNRI(0).mstrNAME = rdr("NAME").ToString()
-                  mudtBUNRI(0).mintGRUP = CInt(rdr("GRUP"))
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME, COALESCE(GRUP, 0) AS GRUP FROM BUNRI WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", mudtBUNRI(0).mintKAISYA, "CD", mudtBUNRI(0).mintCD)
+         If row Is Nothing Then Return False
+         mudtBUNRI(0).mstrNAME = row("NAME").ToString()
+         mudtBUNRI(0).mintGRUP = CInt(row("GRUP"))
+         Return True
       End Function
 
    End Class

@@ -15,17 +15,10 @@ Namespace clsCLASS
       ''' <summary>Reads the class mintKaisya / mintCd into mstrClass_Name; False when there is none.</summary>
       Public Function fncClass_Check() As Boolean
          mstrClass_Name = ""
-         Using cmd As New OracleCommand("SELECT NAME FROM CLASS WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mintKaisya)
-            cmd.Parameters.AddWithValue("CD", mintCd)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mstrClass_Name = rdr("NAME").ToString()
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME FROM CLASS WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", mintKaisya, "CD", mintCd)
+         If row Is Nothing Then Return False
+         mstrClass_Name = row("NAME").ToString()
+         Return True
       End Function
 
    End Class

@@ -104,30 +104,18 @@ Namespace clsCommDB
 
       ''' <summary>The database server's date (yyyymmdd) and time (hhmmss).</summary>
       Public Sub pfcGetSysdate()
-         Using cmd As New OracleCommand("SELECT TO_CHAR(SYSDATE,'YYYYMMDD') AS D, TO_CHAR(SYSDATE,'HH24MISS') AS T FROM DUAL", mcnnMate)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mintSYSDATE = CInt(rdr("D"))
-                  mintSYSDATE_Time = CInt(rdr("T"))
-               End If
-            End Using
-         End Using
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT TO_CHAR(SYSDATE,'YYYYMMDD') AS D, TO_CHAR(SYSDATE,'HH24MISS') AS T FROM DUAL")
+         mintSYSDATE = CInt(row("D"))
+         mintSYSDATE_Time = CInt(row("T"))
       End Sub
 
       ''' <summary>Reads messages intFrom to intTo; mstrMsg_1 takes the first one's text. False when none.</summary>
       Public Function FncGET_MSG(ByVal intFrom As Integer, ByVal intTo As Integer) As Boolean
          mstrMsg_1 = ""
-         Using cmd As New OracleCommand("SELECT MSG_1 FROM MSG WHERE NO BETWEEN :MSGFROM AND :MSGTO ORDER BY NO", mcnnMate)
-            cmd.Parameters.AddWithValue("MSGFROM", intFrom)
-            cmd.Parameters.AddWithValue("MSGTO", intTo)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mstrMsg_1 = rdr("MSG_1").ToString()
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT MSG_1 FROM MSG WHERE NO BETWEEN :MSGFROM AND :MSGTO ORDER BY NO", "MSGFROM", intFrom, "MSGTO", intTo)
+         If row Is Nothing Then Return False
+         mstrMsg_1 = row("MSG_1").ToString()
+         Return True
       End Function
 
       ''' <summary>

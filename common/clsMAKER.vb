@@ -15,17 +15,10 @@ Namespace clsMAKER
       ''' <summary>Reads the maker mintKaisya / mintCd into mstrMaker_Name; False when there is none.</summary>
       Public Function fncMaker_Check() As Boolean
          mstrMaker_Name = ""
-         Using cmd As New OracleCommand("SELECT NAME FROM MAKER WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mintKaisya)
-            cmd.Parameters.AddWithValue("CD", mintCd)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mstrMaker_Name = rdr("NAME").ToString()
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME FROM MAKER WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", mintKaisya, "CD", mintCd)
+         If row Is Nothing Then Return False
+         mstrMaker_Name = row("NAME").ToString()
+         Return True
       End Function
 
    End Class

@@ -27,35 +27,19 @@ Namespace clsSNAME
       ''' <summary>Reads the name of mintKaisya / mintMain / mlngSub into mstrSname_Name; False when there is none.</summary>
       Public Function fncSname_Check() As Boolean
          mstrSname_Name = ""
-         Using cmd As New OracleCommand("SELECT NAME FROM SNAME WHERE KAISYA = :KAISYA AND MAIN = :MAIN AND SUB = :SUB", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mintKaisya)
-            cmd.Parameters.AddWithValue("MAIN", mintMain)
-            cmd.Parameters.AddWithValue("SUB", mlngSub)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mstrSname_Name = rdr("NAME").ToString()
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME FROM SNAME WHERE KAISYA = :KAISYA AND MAIN = :MAIN AND SUB = :SUB", "KAISYA", mintKaisya, "MAIN", mintMain, "SUB", mlngSub)
+         If row Is Nothing Then Return False
+         mstrSname_Name = row("NAME").ToString()
+         Return True
       End Function
 
       ''' <summary>Fills mudtSNAME(0) from its keys mintKAISYA / mintMAIN / mlngSUB; False when there is no such row.</summary>
       Public Function fncその他名_get() As Boolean
-         Using cmd As New OracleCommand("SELECT NAME, COALESCE(VALUE1, 0) AS VALUE1 FROM SNAME WHERE KAISYA = :KAISYA AND MAIN = :MAIN AND SUB = :SUB", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mudtSNAME(0).mintKAISYA)
-            cmd.Parameters.AddWithValue("MAIN", mudtSNAME(0).mintMAIN)
-            cmd.Parameters.AddWithValue("SUB", mudtSNAME(0).mlngSUB)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mudtSNAME(0).mstrNAME = rdr("NAME").ToString()
-                  mudtSNAME(0).mdecVALUE1 = CDec(rdr("VALUE1"))
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME, COALESCE(VALUE1, 0) AS VALUE1 FROM SNAME WHERE KAISYA = :KAISYA AND MAIN = :MAIN AND SUB = :SUB", "KAISYA", mudtSNAME(0).mintKAISYA, "MAIN", mudtSNAME(0).mintMAIN, "SUB", mudtSNAME(0).mlngSUB)
+         If row Is Nothing Then Return False
+         mudtSNAME(0).mstrNAME = row("NAME").ToString()
+         mudtSNAME(0).mdecVALUE1 = CDec(row("VALUE1"))
+         Return True
       End Function
 
    End Class

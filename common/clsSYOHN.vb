@@ -45,25 +45,16 @@ Namespace clsSYOHN
          If mintSyohnTenpoLock = 1 Then
             intTenpo = mudtSYOHN(0).mintTENPO
          End If
-         Using cmd As New OracleCommand("SELECT NM, HINBAN, COLOR, COALESCE(COLONO, 0) AS COLONO, SSIZE, COALESCE(SIZENO, 0) AS SIZENO, COALESCE(MAKER, 0) AS MAKER" &
-                                        " FROM SYOHN WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mudtSYOHN(0).mintKAISYA)
-            cmd.Parameters.AddWithValue("TENPO", intTenpo)
-            cmd.Parameters.AddWithValue("CD", mudtSYOHN(0).mlngCD)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mudtSYOHN(0).mstrNM = rdr("NM").ToString()
-                  mudtSYOHN(0).mstrHINBAN = rdr("HINBAN").ToString()
-                  mudtSYOHN(0).mstrCOLOR = rdr("COLOR").ToString()
-                  mudtSYOHN(0).mintCOLONO = CInt(rdr("COLONO"))
-                  mudtSYOHN(0).mstrSSIZE = rdr("SSIZE").ToString()
-                  mudtSYOHN(0).mintSIZENO = CInt(rdr("SIZENO"))
-                  mudtSYOHN(0).mintMAKER = CInt(rdr("MAKER"))
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NM, HINBAN, COLOR, COALESCE(COLONO, 0) AS COLONO, SSIZE, COALESCE(SIZENO, 0) AS SIZENO, COALESCE(MAKER, 0) AS MAKER FROM SYOHN WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD", "KAISYA", mudtSYOHN(0).mintKAISYA, "TENPO", intTenpo, "CD", mudtSYOHN(0).mlngCD)
+         If row Is Nothing Then Return False
+         mudtSYOHN(0).mstrNM = row("NM").ToString()
+         mudtSYOHN(0).mstrHINBAN = row("HINBAN").ToString()
+         mudtSYOHN(0).mstrCOLOR = row("COLOR").ToString()
+         mudtSYOHN(0).mintCOLONO = CInt(row("COLONO"))
+         mudtSYOHN(0).mstrSSIZE = row("SSIZE").ToString()
+         mudtSYOHN(0).mintSIZENO = CInt(row("SIZENO"))
+         mudtSYOHN(0).mintMAKER = CInt(row("MAKER"))
+         Return True
       End Function
 
    End Class

@@ -24,17 +24,11 @@ Namespace clsSYSTM
 
       ''' <summary>Fills mudtSYSTM(0) from its key mintKAISYA; False when there is no such row.</summary>
       Public Function fncシステム_get() As Boolean
-         Using cmd As New OracleCommand("SELECT COALESCE(HAJIME, 0) AS HAJIME, COALESCE(SIME, 0) AS SIME FROM SYSTM WHERE KAISYA = :KAISYA", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mudtSYSTM(0).mintKAISYA)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mudtSYSTM(0).mintHAJIME = CInt(rdr("HAJIME"))
-                  mudtSYSTM(0).mintSIME = CInt(rdr("SIME"))
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT COALESCE(HAJIME, 0) AS HAJIME, COALESCE(SIME, 0) AS SIME FROM SYSTM WHERE KAISYA = :KAISYA", "KAISYA", mudtSYSTM(0).mintKAISYA)
+         If row Is Nothing Then Return False
+         mudtSYSTM(0).mintHAJIME = CInt(row("HAJIME"))
+         mudtSYSTM(0).mintSIME = CInt(row("SIME"))
+         Return True
       End Function
 
    End Class

@@ -15,17 +15,10 @@ Namespace clsTENPO
       ''' <summary>Reads the store mintKAISYA / mintCD into mstrTENPO_Name; False when there is none.</summary>
       Public Function fncTENPO_Check() As Boolean
          mstrTENPO_Name = ""
-         Using cmd As New OracleCommand("SELECT NAME FROM TENPO WHERE KAISYA = :KAISYA AND CD = :CD", mcnnMate)
-            cmd.Parameters.AddWithValue("KAISYA", mintKAISYA)
-            cmd.Parameters.AddWithValue("CD", mintCD)
-            Using rdr As OracleDataReader = cmd.ExecuteReader()
-               If rdr.Read() Then
-                  mstrTENPO_Name = rdr("NAME").ToString()
-                  Return True
-               End If
-            End Using
-         End Using
-         Return False
+         Dim row As DataRow = fncRow_Get(mcnnMate, "SELECT NAME FROM TENPO WHERE KAISYA = :KAISYA AND CD = :CD", "KAISYA", mintKAISYA, "CD", mintCD)
+         If row Is Nothing Then Return False
+         mstrTENPO_Name = row("NAME").ToString()
+         Return True
       End Function
 
    End Class

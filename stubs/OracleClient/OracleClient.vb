@@ -119,14 +119,6 @@ Namespace System.Data.OracleClient
          End Get
       End Property
 
-      Public Function ExecuteReader() As OracleDataReader
-         Return New OracleDataReader(Inner.ExecuteReader())
-      End Function
-
-      Public Function ExecuteScalar() As Object
-         Return Inner.ExecuteScalar()
-      End Function
-
       Public Function ExecuteNonQuery() As Integer
          Return Inner.ExecuteNonQuery()
       End Function
@@ -146,46 +138,6 @@ Namespace System.Data.OracleClient
       ''' <summary>Adds a value under its name, with or without the leading colon.</summary>
       Public Sub AddWithValue(ByVal parameterName As String, ByVal value As Object)
          mcmdInner.Parameters.AddWithValue(parameterName.TrimStart(":"c), If(value Is Nothing, DBNull.Value, value))
-      End Sub
-
-      Public Sub Clear()
-         mcmdInner.Parameters.Clear()
-      End Sub
-   End Class
-
-   Public Class OracleDataReader
-      Implements IDisposable
-
-      Private ReadOnly mrdrInner As NpgsqlDataReader
-
-      Friend Sub New(ByVal reader As NpgsqlDataReader)
-         mrdrInner = reader
-      End Sub
-
-      Public Function Read() As Boolean
-         Return mrdrInner.Read()
-      End Function
-
-      Default Public ReadOnly Property Item(ByVal name As String) As Object
-         Get
-            Return mrdrInner(name)
-         End Get
-      End Property
-
-      Public Function IsDBNull(ByVal ordinal As Integer) As Boolean
-         Return mrdrInner.IsDBNull(ordinal)
-      End Function
-
-      Public Function GetValue(ByVal ordinal As Integer) As Object
-         Return mrdrInner.GetValue(ordinal)
-      End Function
-
-      Public Sub Close()
-         mrdrInner.Close()
-      End Sub
-
-      Public Sub Dispose() Implements IDisposable.Dispose
-         mrdrInner.Dispose()
       End Sub
    End Class
 
