@@ -76,12 +76,20 @@ Namespace Frm集計明細
          gudtOutTable_1 = New DataTable
       End Sub
 
-      ' Shown is raised only the first time a form is shown (so under Mono), but the caller shows this
-      ' same form for every run; each showing posts the fetch to the dialog's message loop instead.
+      ' Each showing starts the fetch from a timer: Mono raises Shown only on a form's first showing, and
+      ' its modal loop notices a Close() made from BeginInvoke only at the next window message, which a
+      ' timer's tick is.
+      Private WithEvents mtmr集計 As New Timer With {.Interval = 1}
+
       Private Sub mFrm集計明細_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
          If Me.Visible Then
-            Me.BeginInvoke(New MethodInvoker(AddressOf sub集計実行))
+            mtmr集計.Start()
          End If
+      End Sub
+
+      Private Sub mtmr集計_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtmr集計.Tick
+         mtmr集計.Stop()
+         sub集計実行()
       End Sub
 
       ''' <summary>Fills gudtOutTable_1 and closes; on an error the result stays empty.</summary>

@@ -17,7 +17,16 @@ Public Class mFrmRptPrint
       End If
    End Sub
 
+   ' Print types 2 and 3 do their work from a timer's tick: Mono's modal loop notices a Close() made in
+   ' Shown only at the next window message, which the tick is.
+   Private WithEvents mtmrOut As New Timer With {.Interval = 1}
+
    Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+      mtmrOut.Start()
+   End Sub
+
+   Private Sub mtmrOut_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtmrOut.Tick
+      mtmrOut.Stop()
       Select Case gintPrintType
          Case 2
             Dim strPrinter As String = gstrPrinterNm

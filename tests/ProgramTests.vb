@@ -5,10 +5,10 @@ Imports System.Text
 ''' <summary>
 ''' The jobs, run as a user runs them: the program started through its own Sub Main (by Driver, in
 ''' a folder of its own, since the program keeps its state in shared fields and INI files), driven
-''' by its own keys, its modal windows answered by the steps.
+''' by its own keys, its modal windows answered by the steps, on a display with a window manager.
 ''' </summary>
 Public Class ProgramTests
-   Implements IDisposable
+   Implements IDisposable, IClassFixture(Of WindowManager)
 
    Private Shared ReadOnly SJIS As Encoding = Encoding.GetEncoding("Shift_JIS")
    Private ReadOnly mstrDir As String = Path.Combine(Path.GetTempPath(), "mt2145_" & Guid.NewGuid().ToString("N"))
@@ -107,7 +107,6 @@ Public Class ProgramTests
    End Sub
 
    ''' <summary>Runs the program with its start argument over the steps; returns what the shows saw, a line each.</summary>
-   ''' <summary>Runs the program with its start argument over the steps; returns what the shows saw, a line each.</summary>
    Private Function Run(ByVal strArg As String, ParamArray steps() As String) As String
       Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(mstrDir, "MT2145.Tests.exe") & """ " & strArg) With {.UseShellExecute = False}
       psi.EnvironmentVariables("MT2145_STEPS") = String.Join(vbLf, steps)
@@ -121,22 +120,63 @@ Public Class ProgramTests
 End Class
 
 ''' <summary>
+''' openbox on the test display, as a user has one: Mono's modal loops miss a Close() made from a
+''' posted call or from Shown under a window manager, where they would get by without one.
+''' </summary>
+Public Class WindowManager
+   Implements IDisposable
+
+   Private ReadOnly mstrReady As String = Path.Combine(Path.GetTempPath(), "openbox_" & Guid.NewGuid().ToString("N"))
+   Private ReadOnly mprc As Process
+
+   Public Sub New()
+      mprc = Process.Start(New ProcessStartInfo("openbox", "--startup ""touch " & mstrReady & """") With {.UseShellExecute = False})
+      Do Until File.Exists(mstrReady) OrElse mprc.WaitForExit(100)
+      Loop
+   End Sub
+
+   Public Sub Dispose() Implements IDisposable.Dispose
+      If mprc.HasExited = False Then mprc.Kill()
+      File.Delete(mstrReady)
+   End Sub
+End Class
+
+''' <summary>
 ''' The test assembly's entry point, which ProgramTests starts in the program's folder: it hands the
 ''' start argument on to the program's own Sub Main and carries out the steps of MT2145_STEPS from a
-''' timer on the program's UI thread, one at a time, each when its window is there.
+''' thread of its own, one at a time, each when its window is there. It keeps no timer and posts no
+''' periodic message on the program's UI thread, so a modal window that never closes hangs the run.
 ''' </summary>
 Public Class Driver
-   Private Shared mintStep As Integer
    Private Shared steps() As String
    Private Shared ReadOnly msbSeen As New StringBuilder()
 
    Public Shared Sub Main()
       steps = Environment.GetEnvironmentVariable("MT2145_STEPS").Split(ChrW(10))
-      Dim tmr As New System.Windows.Forms.Timer With {.Interval = 100}
-      AddHandler tmr.Tick, AddressOf Tick
-      tmr.Start()
+      Dim thd As New Threading.Thread(AddressOf RunSteps) With {.IsBackground = True}
+      thd.Start()
       MT2145.mFrmMT2145.Main()
       File.WriteAllText(Path.Combine(Application.StartupPath, "seen.txt"), msbSeen.ToString())
+   End Sub
+
+   ''' <summary>
+   ''' Waits for each step's window to be in front, then carries the step out on the UI thread through
+   ''' Invoke, once the window is still in front there; a key through BeginInvoke, since its handler
+   ''' runs on until its job is done.
+   ''' </summary>
+   Private Shared Sub RunSteps()
+      For Each strStep As String In steps
+         Dim strKind As String = strStep.Split(":"c)(0)
+         Dim strArg As String = strStep.Substring(Math.Min(strKind.Length + 1, strStep.Length))
+         Dim blnDone As Boolean = False
+         Do Until blnDone
+            Threading.Thread.Sleep(100)
+            Dim frm As Form = Find(fncForm(strKind))
+            If frm IsNot Nothing Then
+               blnDone = CBool(frm.Invoke(New Func(Of Boolean)(Function() Find(fncForm(strKind)) Is frm AndAlso DoStep(frm, strKind, strArg))))
+            End If
+         Loop
+      Next
    End Sub
 
    ''' <summary>
@@ -144,12 +184,7 @@ Public Class Driver
    ''' printer:name, and the shows: msg (a message box's text; closes it), line (the panel's
    ''' message), text:txt店舗From, viewer (the report's pages; closes it).
    ''' </summary>
-   Private Shared Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
-      If mintStep >= steps.Length Then Exit Sub
-      Dim strKind As String = steps(mintStep).Split(":"c)(0)
-      Dim strArg As String = steps(mintStep).Substring(Math.Min(strKind.Length + 1, steps(mintStep).Length))
-      Dim frm As Form = Find(fncForm(strKind))
-      If frm Is Nothing Then Exit Sub
+   Private Shared Function DoStep(ByVal frm As Form, ByVal strKind As String, ByVal strArg As String) As Boolean
       Dim dlg As Frmプリント範囲.mFrmプリント範囲 = TryCast(frm, Frmプリント範囲.mFrmプリント範囲)
       Select Case strKind
          Case "key"
@@ -181,8 +216,8 @@ Public Class Driver
             Seen(String.Join(vbLf, vwr.Document.Pages.SelectMany(Function(p) p)))
             frm.Close()
       End Select
-      mintStep += 1
-   End Sub
+      Return True
+   End Function
 
    ''' <summary>The window a step waits for.</summary>
    Private Shared Function fncForm(ByVal strKind As String) As String
@@ -196,10 +231,18 @@ Public Class Driver
       End Select
    End Function
 
+   ''' <summary>
+   ''' The window in front, the last shown one open, when it is of the type. Mono's Form sets
+   ''' shown_raised once its Shown handlers have run: a window is visible, and runs what Invoke hands
+   ''' it, while it still loads.
+   ''' </summary>
    Private Shared Function Find(ByVal strType As String) As Form
-      For Each frm As Form In Application.OpenForms
-         If frm.Visible AndAlso frm.GetType().Name = strType Then Return frm
-      Next
+      Dim fldShown As FieldInfo = GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance)
+      Dim frm As Form
+      SyncLock Application.OpenForms
+         frm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
+      End SyncLock
+      If frm IsNot Nothing AndAlso CBool(fldShown.GetValue(frm)) AndAlso frm.GetType().Name = strType Then Return frm
       Return Nothing
    End Function
 
