@@ -150,6 +150,7 @@ End Class
 Public Class Driver
    Private Shared steps() As String
    Private Shared ReadOnly msbSeen As New StringBuilder()
+   Private Shared ReadOnly fldShown As FieldInfo = GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance)
 
    Public Shared Sub Main()
       steps = Environment.GetEnvironmentVariable("MT2145_STEPS").Split(ChrW(10))
@@ -237,7 +238,6 @@ Public Class Driver
    ''' it, while it still loads.
    ''' </summary>
    Private Shared Function Find(ByVal strType As String) As Form
-      Dim fldShown As FieldInfo = GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance)
       Dim frm As Form
       SyncLock Application.OpenForms
          frm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
