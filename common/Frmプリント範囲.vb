@@ -314,7 +314,7 @@ Namespace Frmプリント範囲
          Return str.PadLeft(20, "0"c)
       End Function
 
-      ''' <summary>Checks one box; "" when right, else the fault message. A date typed without slashes is formatted.</summary>
+      ''' <summary>Checks one box, a To box also against its From; "" when right, else the fault message. A date typed without slashes is formatted.</summary>
       Private Function fncCheck(ByVal txt As TextBox) As String
          Dim intI As Integer = CInt(txt.Tag)
          Dim strKey As String = fncKey(txt)
@@ -328,7 +328,7 @@ Namespace Frmプリント範囲
          If intI = C_年月 OrElse intI = C_日付 Then
             txt.Text = strKey.Substring(0, 4) & "/" & strKey.Substring(4, 2) & If(strKey.Length = 8, "/" & strKey.Substring(6), "")
          End If
-         If fncInUse(intI, False) AndAlso fncInUse(intI, True) Then
+         If txt Is mtxtTo(intI) AndAlso fncInUse(intI, False) AndAlso fncInUse(intI, True) Then
             Dim strFrom As String = fncKey(mtxtFrom(intI))
             Dim strTo As String = fncKey(mtxtTo(intI))
             If strFrom IsNot Nothing AndAlso strTo IsNot Nothing AndAlso String.CompareOrdinal(strFrom, strTo) > 0 Then

@@ -113,6 +113,14 @@ Public Class DialogTests
       frm.txt部門To.Text = "0200"
       frm.Press(Keys.F5)
       Assert.False(frm.mblnERR_On)
+      frm.ActiveControl = frm.txt部門From
+      frm.txt部門From.Text = "0300"             'To の前に From を打ち直す
+      frm.Press(Keys.Enter)
+      Assert.False(frm.mblnERR_On)
+      Assert.Same(frm.txt部門To, frm.ActiveControl)
+      frm.Press(Keys.Enter)
+      Assert.True(frm.mblnERR_On)
+      Assert.Same(frm.txt部門To, frm.ActiveControl)
    End Sub
 
    <Fact>
