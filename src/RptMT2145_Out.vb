@@ -641,9 +641,9 @@ Public Class RptMT2145_Out
 
 
         ' In ActiveReports a backslash in a bookmark starts a nested level, so the viewer shows a
-        ' store, category and product tree. The text is read from the controls at format time, so
-        ' it reflects whatever they hold when this row is laid out.
-        Me.Detail.AddBookmark("(店舗：" & Me.txtTENPO_KEY.Text & ")" & Me.lblH_TENPO_NM.Text & "\(" & subStr & ":" & Me.txtBUMON_CD.Text & ")" & Me.txtBUMON_NM.Text & "\(商品：" & Me.txtSYOHN_CD.Text & ")" & Me.txtSYOHN_NM.Text)
+        ' store, category and product tree. The category is read from its fields, since its
+        ' controls sit in the group footer, which formats only after the group's details.
+        Me.Detail.AddBookmark("(店舗：" & Me.txtTENPO_KEY.Text & ")" & Me.lblH_TENPO_NM.Text & "\(" & subStr & ":" & Fields("BUMON_CD").Value & ")" & Fields("BUMON_NM").Value & "\(商品：" & Me.txtSYOHN_CD.Text & ")" & Me.txtSYOHN_NM.Text)
         ' The counter is set to 0 in DataInitialize and in both group footers. The first detail
         ' row after each subtotal is therefore WhiteSmoke, and rows alternate from there: 0
         ' WhiteSmoke, 1 White, 2 WhiteSmoke.
@@ -885,9 +885,11 @@ Public Class RptMT2145_Out
         For intJ = 1 To 15
             With gFrmプリント範囲
 
-                ' This loop switches on mintIndex, not on intJ. Each case reads one fixed slot of
-                ' udtFromTo, and that slot must exist or an IndexOutOfRangeException is thrown.
-                ' Index values with no case, such as 2 or anything above 11, print nothing.
+                ' This loop switches on mintIndex, which picks the header line. intK counts the
+                ' flagged conditions in the first pass's order, so udtFromTo(intK) holds this
+                ' condition's range. Index values with no case, such as 2 or anything above 11,
+                ' print nothing.
+                If .gudt項目Data(intJ).mintFlag = 1 Then intK = intK + 1
                 Select Case .gudt項目Data(intJ).mintIndex
                     Case 1      '大カテゴリーFrom To
                         ' A To box flag of 1 shows the range end and its separator; otherwise only
@@ -899,7 +901,7 @@ Public Class RptMT2145_Out
                                 Me.lbl1To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl1To.Text = udtFromTo(1).strTo
+                                Me.lbl1To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -910,7 +912,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl1.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl1From.Text = udtFromTo(1).strFrom
+                            Me.lbl1From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -922,7 +924,7 @@ Public Class RptMT2145_Out
                                 Me.lbl2To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl2To.Text = udtFromTo(3).strTo
+                                Me.lbl2To.Text = udtFromTo(intK).strTo
 
                             Else
                                 ' Under period option 6, the end of this range and its separator
@@ -932,7 +934,7 @@ Public Class RptMT2145_Out
                                     Me.lbl2To.Visible = True
 
                                     '検索条件Toの設定
-                                    Me.lbl2To.Text = udtFromTo(3).strTo
+                                    Me.lbl2To.Text = udtFromTo(intK).strTo
                                 End If
                             End If
 
@@ -942,7 +944,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl2.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl2From.Text = udtFromTo(3).strFrom
+                            Me.lbl2From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -954,7 +956,7 @@ Public Class RptMT2145_Out
                                 Me.lbl3To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl3To.Text = udtFromTo(4).strTo
+                                Me.lbl3To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -964,7 +966,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl3.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl3From.Text = udtFromTo(4).strFrom
+                            Me.lbl3From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -976,7 +978,7 @@ Public Class RptMT2145_Out
                                 Me.lbl4To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl4To.Text = udtFromTo(5).strTo
+                                Me.lbl4To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -986,7 +988,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl4.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl4From.Text = udtFromTo(5).strFrom
+                            Me.lbl4From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -998,7 +1000,7 @@ Public Class RptMT2145_Out
                                 Me.lbl5To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl5To.Text = udtFromTo(6).strTo
+                                Me.lbl5To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -1008,7 +1010,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl5.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl5From.Text = udtFromTo(6).strFrom
+                            Me.lbl5From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -1020,7 +1022,7 @@ Public Class RptMT2145_Out
                                 Me.lbl6To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl6To.Text = udtFromTo(7).strTo
+                                Me.lbl6To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -1030,7 +1032,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl6.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl6From.Text = udtFromTo(7).strFrom
+                            Me.lbl6From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -1042,7 +1044,7 @@ Public Class RptMT2145_Out
                                 Me.lbl7To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl7To.Text = udtFromTo(8).strTo
+                                Me.lbl7To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -1052,7 +1054,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl7.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl7From.Text = udtFromTo(8).strFrom
+                            Me.lbl7From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -1064,7 +1066,7 @@ Public Class RptMT2145_Out
                                 Me.lbl8To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl8To.Text = udtFromTo(9).strTo
+                                Me.lbl8To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -1074,7 +1076,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl8.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl8From.Text = udtFromTo(9).strFrom
+                            Me.lbl8From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -1086,7 +1088,7 @@ Public Class RptMT2145_Out
                                 Me.lbl9To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl9To.Text = udtFromTo(10).strTo
+                                Me.lbl9To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -1096,7 +1098,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl9.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl9From.Text = udtFromTo(10).strFrom
+                            Me.lbl9From.Text = udtFromTo(intK).strFrom
 
                         End If
 
@@ -1108,7 +1110,7 @@ Public Class RptMT2145_Out
                                 Me.lbl10To.Visible = True
 
                                 '検索条件Toの設定
-                                Me.lbl10To.Text = udtFromTo(11).strTo
+                                Me.lbl10To.Text = udtFromTo(intK).strTo
 
                             End If
 
@@ -1118,7 +1120,7 @@ Public Class RptMT2145_Out
                             '検索条件項目名の設定
                             Me.lbl10.Text = Replace(.gudt項目Data(intJ).mstrName, "*", "")
                             '検索条件Fromの設定
-                            Me.lbl10From.Text = udtFromTo(11).strFrom
+                            Me.lbl10From.Text = udtFromTo(intK).strFrom
 
                         End If
 

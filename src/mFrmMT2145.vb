@@ -1586,6 +1586,7 @@ Public Class mFrmMT2145
             Case 17      '設定
                form設定 = New FrmMT2145_設定
                form設定.ShowDialog()
+               form設定.Dispose()
                form設定 = Nothing
                .CntFP.cntsubFP_Disp(1)      'FUNCボタン表示
 
@@ -1607,6 +1608,7 @@ Public Class mFrmMT2145
                      ' Frm帳票ヘッダー reads this code.
                      gintPrintType = 1            '帳票ヘッダー印刷定義    1:印字 2:即印字 3:PDF 4:CSV
                      Frm帳票ヘッダー.ShowDialog()      '帳票ヘッダー印刷定義フォーム表示
+                     Frm帳票ヘッダー.Dispose()
                      Frm帳票ヘッダー = Nothing      '帳票ヘッダー印刷定義フォームクリア
 
                   End If
@@ -1629,6 +1631,7 @@ Public Class mFrmMT2145
 
                      gintPrintType = 2            '帳票ヘッダー印刷定義    1:印字 2:即印字 3:PDF 4:CSV
                      Frm帳票ヘッダー.ShowDialog()            '帳票ヘッダー印刷定義フォーム表示
+                     Frm帳票ヘッダー.Dispose()
                      Frm帳票ヘッダー = Nothing            '帳票ヘッダー印刷定義フォームクリア
 
                      With gobjCommDB
@@ -1660,6 +1663,7 @@ Public Class mFrmMT2145
                      If intRet = 0 Then            'OK
                         gintPrintType = 3         '帳票ヘッダー印刷定義    1:印字 2:即印字 3:PDF 4:CSV
                         Frm帳票ヘッダー.ShowDialog()      '帳票ヘッダー印刷定義フォーム表示
+                        Frm帳票ヘッダー.Dispose()
                         Frm帳票ヘッダー = Nothing      '帳票ヘッダー印刷定義フォームクリア
                      End If
                   Else
@@ -1946,7 +1950,7 @@ Public Class mFrmMT2145
 
          '担当者
          If gudt項目Data(C_担当者).mintFlag = 1 Then
-            If CLng(gFrmプリント範囲.txt担当者From.Text) = 0 And CLng(gFrmプリント範囲.txt担当者To.Text) >= 9999999999999 Then
+            If CLng(gFrmプリント範囲.txt担当者From.Text) = 0 And CLng(gFrmプリント範囲.txt担当者To.Text) >= 99999 Then
             Else
                .gPara基本(C_担当者).blnWhereFlag = True
                .gPara基本(C_担当者).lngFrom = CLng(gFrmプリント範囲.txt担当者From.Text)
@@ -1966,7 +1970,7 @@ Public Class mFrmMT2145
 
          '委託
          If gudt項目Data(C_委託).mintFlag = 1 Then
-            If CLng(gFrmプリント範囲.txt委託From.Text) = 0 And CLng(gFrmプリント範囲.txt委託To.Text) = 999999999 Then
+            If CLng(gFrmプリント範囲.txt委託From.Text) = 0 And CLng(gFrmプリント範囲.txt委託To.Text) >= 9 Then
             Else
                .gPara基本(19).blnWhereFlag = True
                .gPara基本(19).lngFrom = CLng(gFrmプリント範囲.txt委託From.Text)

@@ -61,6 +61,16 @@ Public Class ProgramTests
    End Sub
 
    <Fact>
+   Public Sub F5_WithAConditionNotInUse_ShowsEachRangeOnItsOwnLine()
+      Run("", "key:F1")
+      Dim strXml As String = Path.Combine(mstrDir, "INI", "MT2145_商品売上売単価.xml")
+      File.WriteAllText(strXml, File.ReadAllText(strXml, SJIS).Replace("基準年月*:     ,0001,", "基準年月*:     ,0000,"), SJIS)
+      Dim strSeen As String = Run("", "set:txt日付From=2031/05/01", "set:txt日付To=2031/05/31", "key:F5", "viewer", "key:F1")
+      Assert.Matches("日付: +2031/05/01 +～ +2031/05/31", strSeen)
+      Assert.Matches("商品: +0000000000000 +～ +9999999999999", strSeen)
+   End Sub
+
+   <Fact>
    Public Sub Key17_SavesThePrinter_F6PrintsToIt()
       Dim strPrint As String = Path.Combine(Path.GetTempPath(), "MT2145TEST.txt")
       File.Delete(strPrint)
@@ -110,10 +120,11 @@ Public Class ProgramTests
    Private Function Run(ByVal strArg As String, ParamArray steps() As String) As String
       Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(mstrDir, "MT2145.Tests.exe") & """ " & strArg) With {.UseShellExecute = False}
       psi.EnvironmentVariables("MT2145_STEPS") = String.Join(vbLf, steps)
+      Dim strSeen As String = Path.Combine(mstrDir, "seen.txt")
+      File.Delete(strSeen)
       Using prc As Process = Process.Start(psi)
          If prc.WaitForExit(120000) = False Then prc.Kill()
       End Using
-      Dim strSeen As String = Path.Combine(mstrDir, "seen.txt")
       Assert.True(File.Exists(strSeen), "the program did not end")
       Return File.ReadAllText(strSeen)
    End Function
