@@ -313,7 +313,7 @@ Public Class mFrmMT2145
    ''' </summary>
    Private Sub gFrmプリント範囲_ShownGo()
       If gintIni処理店舗 <> 99999 Then           '全店以外
-         gFrmプリント範囲.gudt項目Data(1).mintToTxtFlag = 0         'テキストTO入力スキップ
+         gFrmプリント範囲.gudt項目Data(C_店舗).mintToTxtFlag = 0         'テキストTO入力スキップ
          gFrmプリント範囲.txt年月From.SelectAll()
       End If
    End Sub
@@ -358,8 +358,8 @@ Public Class mFrmMT2145
          .mcntHP_NAME(7) = "担当者:"
          .mcntHP_NAME(8) = Format(glngIni担当者, "####0")
          If Len(mXml画面定義.Xmlプリンター.Trim()) > 0 Then
-            ' Slot 11, which is C_担当者's value, shows the printer name when the XML gives one.
-            .mcntHP_NAME(C_担当者) = mXml画面定義.Xmlプリンター
+            ' Slot 11 shows the printer name when the XML gives one.
+            .mcntHP_NAME(11) = mXml画面定義.Xmlプリンター
          End If
 
          .mcntHP_Disp()      'ヘッダー部画面表示
@@ -369,41 +369,41 @@ Public Class mFrmMT2145
       With gFrmプリント範囲.CntFP
          .mcntFP_Init()
          .mcntFPintF_FUNC(0) = True
-         .mcntFPintF_FUNC(1) = True
-         .mcntFPstrL_NAME(1) = "F1"
-         .mcntFPstrB_NAME(1) = "終了"
-         .mcntFPcolBColor(1) = Color.LightCoral
-         .mcntFPcolFColor(1) = Color.Black
+         .mcntFPintF_FUNC(C_F終了) = True
+         .mcntFPstrL_NAME(C_F終了) = "F1"
+         .mcntFPstrB_NAME(C_F終了) = "終了"
+         .mcntFPcolBColor(C_F終了) = Color.LightCoral
+         .mcntFPcolFColor(C_F終了) = Color.Black
 
-         .mcntFPintF_FUNC(3) = False
-         .mcntFPstrL_NAME(3) = "F3"
-         .mcntFPstrB_NAME(3) = "中止"
-         .mcntFPcolBColor(3) = Color.LightPink
-         .mcntFPcolFColor(3) = Color.Red
+         .mcntFPintF_FUNC(C_F中止) = False
+         .mcntFPstrL_NAME(C_F中止) = "F3"
+         .mcntFPstrB_NAME(C_F中止) = "中止"
+         .mcntFPcolBColor(C_F中止) = Color.LightPink
+         .mcntFPcolFColor(C_F中止) = Color.Red
 
-         .mcntFPintF_FUNC(5) = True
-         .mcntFPstrL_NAME(5) = "F5"
-         .mcntFPstrB_NAME(5) = "表示"
-         .mcntFPcolBColor(5) = gcolB表示
-         .mcntFPcolFColor(5) = gcolF表示
+         .mcntFPintF_FUNC(C_F印刷) = True
+         .mcntFPstrL_NAME(C_F印刷) = "F5"
+         .mcntFPstrB_NAME(C_F印刷) = "表示"
+         .mcntFPcolBColor(C_F印刷) = gcolB表示
+         .mcntFPcolFColor(C_F印刷) = gcolF表示
 
-         .mcntFPintF_FUNC(6) = True
-         .mcntFPstrL_NAME(6) = "F6"
-         .mcntFPstrB_NAME(6) = "即印字"
-         .mcntFPcolBColor(6) = gcolB即印字
-         .mcntFPcolFColor(6) = gcolF即印字
+         .mcntFPintF_FUNC(C_F即印刷) = True
+         .mcntFPstrL_NAME(C_F即印刷) = "F6"
+         .mcntFPstrB_NAME(C_F即印刷) = "即印字"
+         .mcntFPcolBColor(C_F即印刷) = gcolB即印字
+         .mcntFPcolFColor(C_F即印刷) = gcolF即印字
 
-         .mcntFPintF_FUNC(7) = True
-         .mcntFPstrL_NAME(7) = "F7"
-         .mcntFPstrB_NAME(7) = "ＰＤＦ"
-         .mcntFPcolBColor(7) = gcolBＰＤＦ
-         .mcntFPcolFColor(7) = gcolFＰＤＦ
+         .mcntFPintF_FUNC(C_FＰＤＦ) = True
+         .mcntFPstrL_NAME(C_FＰＤＦ) = "F7"
+         .mcntFPstrB_NAME(C_FＰＤＦ) = "ＰＤＦ"
+         .mcntFPcolBColor(C_FＰＤＦ) = gcolBＰＤＦ
+         .mcntFPcolFColor(C_FＰＤＦ) = gcolFＰＤＦ
 
-         .mcntFPintF_FUNC(8) = True
-         .mcntFPstrL_NAME(8) = "F8"
-         .mcntFPstrB_NAME(8) = "ＣＳＶ"
-         .mcntFPcolBColor(8) = gcolBＣＳＶ
-         .mcntFPcolFColor(8) = gcolFＣＳＶ
+         .mcntFPintF_FUNC(C_FＣＳＶ) = True
+         .mcntFPstrL_NAME(C_FＣＳＶ) = "F8"
+         .mcntFPstrB_NAME(C_FＣＳＶ) = "ＣＳＶ"
+         .mcntFPcolBColor(C_FＣＳＶ) = gcolBＣＳＶ
+         .mcntFPcolFColor(C_FＣＳＶ) = gcolFＣＳＶ
 
          .mcntFPintF_FUNC(C_F担当) = False
          .mcntFPstrL_NAME(C_F担当) = "F1 "
@@ -433,31 +433,31 @@ Public Class mFrmMT2145
 
       ' These overwrite the copied flags, so F3, F13 and F17 end up enabled although the panel set
       ' them False.
-      gFrmプリント範囲.Fkey(1) = True
-      gFrmプリント範囲.Fkey(3) = True
-      gFrmプリント範囲.Fkey(5) = True
-      gFrmプリント範囲.Fkey(6) = True
-      gFrmプリント範囲.Fkey(7) = True
-      gFrmプリント範囲.Fkey(8) = True
-      gFrmプリント範囲.Fkey(13) = True
-      gFrmプリント範囲.Fkey(17) = True
+      gFrmプリント範囲.Fkey(C_F終了) = True
+      gFrmプリント範囲.Fkey(C_F中止) = True
+      gFrmプリント範囲.Fkey(C_F印刷) = True
+      gFrmプリント範囲.Fkey(C_F即印刷) = True
+      gFrmプリント範囲.Fkey(C_FＰＤＦ) = True
+      gFrmプリント範囲.Fkey(C_FＣＳＶ) = True
+      gFrmプリント範囲.Fkey(C_F担当) = True
+      gFrmプリント範囲.Fkey(C_F設定) = True
 
       gFrmプリント範囲.subFkey_Function()      'FUNCボタンコントロール
 
       ' An all store terminal starts with both store boxes checked. Others start with only
       ' individual stores.
       If gintIni処理店舗 = 99999 Then           '全店
-         gFrmプリント範囲.gudtチェックボックス項目Data(1).mblnchkNm1_Chk = True         '個別店舗
-         gFrmプリント範囲.gudtチェックボックス項目Data(1).mblnchkNm2_Chk = True         '店舗合計
+         gFrmプリント範囲.gudtチェックボックス項目Data(C_チェック1).mblnchkNm1_Chk = True         '個別店舗
+         gFrmプリント範囲.gudtチェックボックス項目Data(C_チェック1).mblnchkNm2_Chk = True         '店舗合計
       Else
-         gFrmプリント範囲.gudtチェックボックス項目Data(1).mblnchkNm1_Chk = True         '個別店舗
-         gFrmプリント範囲.gudtチェックボックス項目Data(1).mblnchkNm2_Chk = False         '店舗合計
+         gFrmプリント範囲.gudtチェックボックス項目Data(C_チェック1).mblnchkNm1_Chk = True         '個別店舗
+         gFrmプリント範囲.gudtチェックボックス項目Data(C_チェック1).mblnchkNm2_Chk = False         '店舗合計
       End If
 
       ' The defaults are 部門別 for grouping and 本年度 for range. They are set before subCommand_処理 so
       ' the command line can override the period.
-      gFrmプリント範囲.gudtラジオボックス項目Data(1).mblnchkNm2_Chk = True            '部門別
-      gFrmプリント範囲.gudtラジオボックス項目Data(3).mblnchkNm1_Chk = True            '本年度
+      gFrmプリント範囲.gudtラジオボックス項目Data(C_ラジオ1).mblnchkNm2_Chk = True            '部門別
+      gFrmプリント範囲.gudtラジオボックス項目Data(C_ラジオ3).mblnchkNm1_Chk = True            '本年度
 
       Call subCommand_処理()           'コマンドライン入力処理
 
@@ -469,41 +469,39 @@ Public Class mFrmMT2145
    End Sub
 
    Private Sub subCommand_処理()
-      ' Index 2 is the period radio group. The command line affects it only when the group is in
-      ' use.
-      Dim mint As Integer = 2
+      ' The command line affects the period radio group only when the group is in use.
       With gFrmプリント範囲
 
-         If .gudtラジオボックス項目Data(mint).mintFlag = 1 Then
+         If .gudtラジオボックス項目Data(C_ラジオ2).mintFlag = 1 Then
             ' An empty, non-numeric, zero or out of range value selects 期間指定. For example, "3"
             ' selects monthly.
             If gudtCommandData(1).mstrConnand = "" Then
                '空白時
-               .gudtラジオボックス項目Data(mint).mblnchkNm6_Chk = True            '期間指定
+               .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True            '期間指定
             Else
                If IsNumeric(gudtCommandData(1).mstrConnand) = False Then
                   '数値以外
-                  .gudtラジオボックス項目Data(mint).mblnchkNm6_Chk = True            '期間指定
+                  .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True            '期間指定
                Else
                   If CInt(gudtCommandData(1).mstrConnand) = 0 Then
                      'ゼロ時
-                     .gudtラジオボックス項目Data(mint).mblnchkNm6_Chk = True            '期間指定
+                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True            '期間指定
                   Else
                      Select Case CInt(gudtCommandData(1).mstrConnand)
                         Case 1
-                           .gudtラジオボックス項目Data(mint).mblnchkNm1_Chk = True         '日次
+                           .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True         '日次
                         Case 2
-                           .gudtラジオボックス項目Data(mint).mblnchkNm2_Chk = True         '週
+                           .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm2_Chk = True         '週
                         Case 3
-                           .gudtラジオボックス項目Data(mint).mblnchkNm3_Chk = True         '月次
+                           .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm3_Chk = True         '月次
                         Case 4
-                           .gudtラジオボックス項目Data(mint).mblnchkNm4_Chk = True         '４半期
+                           .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm4_Chk = True         '４半期
                         Case 5
-                           .gudtラジオボックス項目Data(mint).mblnchkNm5_Chk = True         '年次
+                           .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm5_Chk = True         '年次
                         Case 6
-                           .gudtラジオボックス項目Data(mint).mblnchkNm6_Chk = True         '期間指定
+                           .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True         '期間指定
                         Case Else
-                           .gudtラジオボックス項目Data(mint).mblnchkNm6_Chk = True         '期間指定
+                           .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True         '期間指定
                      End Select
                   End If
                End If
@@ -791,16 +789,14 @@ Public Class mFrmMT2145
          .mstrHeaderNm7 = strData(7)
          .mstrHeaderNm8 = strData(8)
          .mstrHeaderNm9 = strData(9)
-         ' C_得意先, C_担当者, C_レポート, C_レジ and C_F設定 serve here only as the numbers 10, 11, 14, 15 and
-         ' 17. Renumbering any of them shifts which field is read.
-         .mstrHeaderNm10 = strData(C_得意先)
-         .mstrHeaderNm11 = strData(C_担当者)
+         .mstrHeaderNm10 = strData(10)
+         .mstrHeaderNm11 = strData(11)
          .mstrHeaderNm12 = strData(12)
          .mstrHeaderNm13 = strData(13)
-         .mstrHeaderNm14 = strData(C_レポート)
-         .mstrHeaderNm15 = strData(C_レジ)
+         .mstrHeaderNm14 = strData(14)
+         .mstrHeaderNm15 = strData(15)
          .mstrHeaderNm16 = strData(16)
-         .mstrHeaderNm17 = strData(C_F設定)
+         .mstrHeaderNm17 = strData(17)
          .mstrHeaderNm18 = strData(18)
          .mstrHeaderNm19 = strData(19)
          .mstrHeaderNm20 = strData(20)
@@ -834,15 +830,14 @@ Public Class mFrmMT2145
          .mblnchkNm1Flag = strData(7)
          .mintchkNm1_X = strData(8)
          .mintchkNm1_Y = strData(9)
-         ' Fields 10, 11, 14, 15 and 17 are read through constants that only supply those numbers.
-         .mstrchkNm1 = strData(C_得意先)
-         .mblnchkNm2Flag = strData(C_担当者)
+         .mstrchkNm1 = strData(10)
+         .mblnchkNm2Flag = strData(11)
          .mintchkNm2_X = strData(12)
          .mintchkNm2_Y = strData(13)
-         .mstrchkNm2 = strData(C_レポート)
-         .mblnchkNm3Flag = strData(C_レジ)
+         .mstrchkNm2 = strData(14)
+         .mblnchkNm3Flag = strData(15)
          .mintchkNm3_X = strData(16)
-         .mintchkNm3_Y = strData(C_F設定)
+         .mintchkNm3_Y = strData(17)
          .mstrchkNm3 = strData(18)
          .mblnchkNm4Flag = strData(19)
          .mintchkNm4_X = strData(20)
@@ -876,14 +871,14 @@ Public Class mFrmMT2145
          .mblnchkNm1Flag = strData(7)
          .mintchkNm1_X = strData(8)
          .mintchkNm1_Y = strData(9)
-         .mstrchkNm1 = strData(C_得意先)
-         .mblnchkNm2Flag = strData(C_担当者)
+         .mstrchkNm1 = strData(10)
+         .mblnchkNm2Flag = strData(11)
          .mintchkNm2_X = strData(12)
          .mintchkNm2_Y = strData(13)
-         .mstrchkNm2 = strData(C_レポート)
-         .mblnchkNm3Flag = strData(C_レジ)
+         .mstrchkNm2 = strData(14)
+         .mblnchkNm3Flag = strData(15)
          .mintchkNm3_X = strData(16)
-         .mintchkNm3_Y = strData(C_F設定)
+         .mintchkNm3_Y = strData(17)
          .mstrchkNm3 = strData(18)
          .mblnchkNm4Flag = strData(19)
          .mintchkNm4_X = strData(20)
@@ -916,16 +911,15 @@ Public Class mFrmMT2145
          .mintTabStop = strData(7)
          .mintHome = strData(8)
          .mintOrder = strData(9)
-         ' Fields 10, 11, 14, 15 and 17 are read through the constants. The order matches the
-         ' column names in Xml名称.
-         .mintNoteFlag = strData(C_得意先)
-         .mstrNoteContents = strData(C_担当者)
+         ' The order matches the column names in Xml名称.
+         .mintNoteFlag = strData(10)
+         .mstrNoteContents = strData(11)
          .mintToTxtFlag = strData(12)
          .mlngInitFrom = strData(13)
-         .mlngInitTo = strData(C_レポート)
-         .mintNnsMaxByte = strData(C_レジ)
+         .mlngInitTo = strData(14)
+         .mintNnsMaxByte = strData(15)
          .mintCopyFlag = strData(16)
-         .mstrMemo1 = strData(C_F設定)
+         .mstrMemo1 = strData(17)
          .mstrMemo2 = strData(18)
       End With
 
@@ -1583,21 +1577,21 @@ Public Class mFrmMT2145
          Call subMainDataTable_Set()
 
          Select Case e
-            Case 17      '設定
+            Case C_F設定      '設定
                form設定 = New FrmMT2145_設定
                form設定.ShowDialog()
                form設定.Dispose()
                form設定 = Nothing
                .CntFP.cntsubFP_Disp(1)      'FUNCボタン表示
 
-            Case 1      '終了
+            Case C_F終了      '終了
                ' The staff code is copied back before closing, so FormClosed writes the value from
                ' the dialog into the settings.
                glngIni担当者 = .glngIni担当者
                .Close()
                Me.Close()
 
-            Case 5      '印刷
+            Case C_F印刷      '印刷
 
                If fnc実行条件チェック() = True Then
 
@@ -1614,7 +1608,7 @@ Public Class mFrmMT2145
                   End If
                End If
 
-            Case 6      '即印字
+            Case C_F即印刷      '即印字
                If fnc実行条件チェック() = True Then
 
                   Call subプリント実行処理()         'プリント処理
@@ -1644,7 +1638,7 @@ Public Class mFrmMT2145
                   End If
                End If
 
-            Case 7   'ＰＤＦ
+            Case C_FＰＤＦ   'ＰＤＦ
 
                If fnc実行条件チェック() = True Then
 
@@ -1675,7 +1669,7 @@ Public Class mFrmMT2145
                   End If
                End If
 
-            Case 8      'ＣＳＶ
+            Case C_FＣＳＶ      'ＣＳＶ
                If fnc実行条件チェック() = True Then
 
                   Call subプリント実行処理()         'プリント処理
@@ -1713,8 +1707,7 @@ Public Class mFrmMT2145
       With gFrmプリント範囲
          If .mblnERR_On = True Then
             With gobjCommDB
-               ' C_F設定 serves here only as the message number 17.
-               If .FncGET_MSG(C_F設定, C_F設定) Then
+               If .FncGET_MSG(17, 17) Then
                   gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                End If
             End With
@@ -1727,7 +1720,7 @@ Public Class mFrmMT2145
 
          If .chk1_1.Checked = False And .chk1_2.Checked = False Then
             With gobjCommDB
-               If .FncGET_MSG(C_F設定, C_F設定) Then
+               If .FncGET_MSG(17, 17) Then
                   gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                End If
             End With
@@ -1930,8 +1923,8 @@ Public Class mFrmMT2145
          If gudt項目Data(C_クラス).mintFlag = 1 Then
             If CLng(gFrmプリント範囲.txtクラスFrom.Text) = 0 And CLng(gFrmプリント範囲.txtクラスTo.Text) >= 9999 Then
             Else
-               ' The gPara基本 slots do not follow the C_ constants. クラス goes to 9, 商品 to 10
-               ' (C_得意先), 得意先 to 12, レポート to 15 (C_レジ) and レジ to 20.
+               ' The gPara基本 slots do not follow the C_ constants. クラス goes to 9, 商品 to 10,
+               ' 得意先 to 12, レポート to 15 and レジ to 20.
                .gPara基本(9).blnWhereFlag = True
                .gPara基本(9).lngFrom = CLng(gFrmプリント範囲.txtクラスFrom.Text)
                .gPara基本(9).lngTo = CLng(gFrmプリント範囲.txtクラスTo.Text)
@@ -1942,9 +1935,9 @@ Public Class mFrmMT2145
          If gudt項目Data(C_商品).mintFlag = 1 Then
             If CLng(gFrmプリント範囲.txt商品From.Text) = 0 And CLng(gFrmプリント範囲.txt商品To.Text) >= 9999999999999 Then
             Else
-               .gPara基本(C_得意先).blnWhereFlag = True
-               .gPara基本(C_得意先).lngFrom = CLng(gFrmプリント範囲.txt商品From.Text)
-               .gPara基本(C_得意先).lngTo = CLng(gFrmプリント範囲.txt商品To.Text)
+               .gPara基本(10).blnWhereFlag = True
+               .gPara基本(10).lngFrom = CLng(gFrmプリント範囲.txt商品From.Text)
+               .gPara基本(10).lngTo = CLng(gFrmプリント範囲.txt商品To.Text)
             End If
          End If
 
@@ -1982,9 +1975,9 @@ Public Class mFrmMT2145
          If gudt項目Data(C_レポート).mintFlag = 1 Then
             If CLng(gFrmプリント範囲.txtレポートFrom.Text) = 0 And CLng(gFrmプリント範囲.txtレポートTo.Text) >= 9999 Then
             Else
-               .gPara基本(C_レジ).blnWhereFlag = True
-               .gPara基本(C_レジ).lngFrom = CLng(gFrmプリント範囲.txtレポートFrom.Text)
-               .gPara基本(C_レジ).lngTo = CLng(gFrmプリント範囲.txtレポートTo.Text)
+               .gPara基本(15).blnWhereFlag = True
+               .gPara基本(15).lngFrom = CLng(gFrmプリント範囲.txtレポートFrom.Text)
+               .gPara基本(15).lngTo = CLng(gFrmプリント範囲.txtレポートTo.Text)
             End If
          End If
 
