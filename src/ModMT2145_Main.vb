@@ -377,11 +377,10 @@ Module ModMT2145_Main
     ''' </summary>
     Public Function FncMAKER_GET() As String
         Dim strData As String = ""
-        Dim iRow As Integer = 0
         With gobjSyohn
-            If .mudtSYOHN(iRow).mintMAKER > 0 Then
+            If .mudtSYOHN(0).mintMAKER > 0 Then
                 gobjMaker.mintKaisya = gintIni会社
-                gobjMaker.mintCd = .mudtSYOHN(iRow).mintMAKER
+                gobjMaker.mintCd = .mudtSYOHN(0).mintMAKER
                 If gobjMaker.fncMaker_Check = True Then
                     strData = gobjMaker.mstrMaker_Name
                 End If
@@ -394,28 +393,26 @@ Module ModMT2145_Main
     ''' </summary>
     Public Function FncHINBAN_GET() As String
         Dim strData As String = ""
-        Dim iRow As Integer = 0
         With gobjSyohn
-            strData = .mudtSYOHN(iRow).mstrHINBAN
+            strData = .mudtSYOHN(0).mstrHINBAN
         End With
         Return strData
     End Function
     Public Function FncCOLOR_GET() As String
         Dim strData As String = ""
-        Dim iRow As Integer = 0
         With gobjSyohn
             ' When gintColor_Select is 1, the colour text stored on the product is used. Otherwise
             ' the colour number is looked up in gobjSNAME under main key 8. Colour number 0 gives
             ' "".
             If gintColor_Select = 1 Then
-                strData = .mudtSYOHN(iRow).mstrCOLOR
+                strData = .mudtSYOHN(0).mstrCOLOR
             Else
-                If .mudtSYOHN(iRow).mintCOLONO > 0 Then
+                If .mudtSYOHN(0).mintCOLONO > 0 Then
                     ' This changes the shared gobjSNAME key fields, which also affects any caller
                     ' that reads gobjSNAME afterwards.
                     gobjSNAME.mintKaisya = gintIni会社
                     gobjSNAME.mintMain = 8
-                    gobjSNAME.mlngSub = .mudtSYOHN(iRow).mintCOLONO
+                    gobjSNAME.mlngSub = .mudtSYOHN(0).mintCOLONO
                     If gobjSNAME.fncSname_Check = True Then
                         strData = gobjSNAME.mstrSname_Name
                     End If
@@ -426,17 +423,16 @@ Module ModMT2145_Main
     End Function
     Public Function FncSIZE_GET() As String
         Dim strData As String = ""
-        Dim iRow As Integer = 0
         With gobjSyohn
             ' Same rule as the colour: gintSize_Select 1 takes the product's own size text,
             ' otherwise the size number is looked up under main key 6.
             If gintSize_Select = 1 Then
-                strData = .mudtSYOHN(iRow).mstrSSIZE
+                strData = .mudtSYOHN(0).mstrSSIZE
             Else
-                If .mudtSYOHN(iRow).mintSIZENO > 0 Then
+                If .mudtSYOHN(0).mintSIZENO > 0 Then
                     gobjSNAME.mintKaisya = gintIni会社
                     gobjSNAME.mintMain = 6
-                    gobjSNAME.mlngSub = .mudtSYOHN(iRow).mintSIZENO
+                    gobjSNAME.mlngSub = .mudtSYOHN(0).mintSIZENO
                     If gobjSNAME.fncSname_Check = True Then
                         strData = gobjSNAME.mstrSname_Name
                     End If

@@ -9,7 +9,7 @@ Public Class RptMT2145_Out
     ''' <summary>
     ''' Row-shading counter: even values shade the detail row.
     ''' </summary>
-    Dim i As Integer = 1
+    Dim mintShadeCnt As Integer = 1
 
     Dim mintGyo As Integer                  '行
     Dim mintDataMax As Integer              'ヘッダー項目Ｍａｘ値
@@ -399,7 +399,7 @@ Public Class RptMT2145_Out
     ''' Runs once before the first fetch. It sets layout flags, header captions and filter captions,
     ''' registers the fields, and fills the report-level fields that never change per row.
     ''' </summary>
-    Private Sub RptMT2125_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
+    Private Sub RptMT2145_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataInitialize
 
         ' In total-page mode 1, the page number and its label are hidden, Label6 is moved, and
         ' txtTotalPage sums over the whole report.
@@ -473,7 +473,7 @@ Public Class RptMT2145_Out
         Fields.Add("HINCOSI")
         ' Restarts row shading so the first detail row is WhiteSmoke. This overrides the field's
         ' initial value of 1.
-        i = 0
+        mintShadeCnt = 0
 
 
         'タイトル変数を初期化
@@ -500,14 +500,7 @@ Public Class RptMT2145_Out
     ''' In unbound mode this supplies one row of gdtbMain per call. It sets every field, including
     ''' title and names, from the current row.
     ''' </summary>
-    Private Sub RptMT2125_Out2_FetchData(ByVal sender As System.Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-
-        Dim mintDtlMax As Integer
-        Dim intCount As Integer
-
-        mintDtlMax = gdtbMain.Columns.Count
-        intCount = 0
-
+    Private Sub RptMT2145_Out_FetchData(ByVal sender As System.Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
         ' Once the zero-based cursor passes the last row, EOF ends the data. With an empty table
         ' the first fetch already returns EOF and no detail rows print.
@@ -647,13 +640,13 @@ Public Class RptMT2145_Out
         ' The counter is set to 0 in DataInitialize and in both group footers. The first detail
         ' row after each subtotal is therefore WhiteSmoke, and rows alternate from there: 0
         ' WhiteSmoke, 1 White, 2 WhiteSmoke.
-        If i Mod 2 = 0 Then
+        If mintShadeCnt Mod 2 = 0 Then
             Me.Detail.BackColor = System.Drawing.Color.WhiteSmoke
         Else
             Me.Detail.BackColor = System.Drawing.Color.White
         End If
 
-        i += 1
+        mintShadeCnt += 1
 
 
     End Sub
@@ -1191,7 +1184,7 @@ Public Class RptMT2145_Out
     Private Sub GrpFTENPO_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFTENPO.Format
         sub店舗計ﾃﾞｰﾀ設定()
 
-        i = 0
+        mintShadeCnt = 0
     End Sub
     ''' <summary>
     ''' Computes the margin for the axis subtotal, then restarts row shading for the next group.
@@ -1199,7 +1192,7 @@ Public Class RptMT2145_Out
     Private Sub GrpFBUMON_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFBUMON.Format
         sub部門計ﾃﾞｰﾀ設定()
 
-        i = 0
+        mintShadeCnt = 0
 
     End Sub
     ''' <summary>

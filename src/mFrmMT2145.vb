@@ -332,13 +332,9 @@ Public Class mFrmMT2145
       AddHandler gFrmプリント範囲.Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo
 
       gFrmプリント範囲.mstr画面定義_File = mstr画面定義_File
-      ReDim gFrmプリント範囲.gudtCommandData(gudtCommandData.Length)
       gFrmプリント範囲.gudtCommandData = gudtCommandData
-      ReDim gFrmプリント範囲.gudtチェックボックス項目Data(gudtチェックボックス項目Data.Length)
       gFrmプリント範囲.gudtチェックボックス項目Data = gudtチェックボックス項目Data
-      ReDim gFrmプリント範囲.gudtラジオボックス項目Data(gudtラジオボックス項目Data.Length)
       gFrmプリント範囲.gudtラジオボックス項目Data = gudtラジオボックス項目Data
-      ReDim gFrmプリント範囲.gudt項目Data(gudt項目Data.Length)
       gFrmプリント範囲.gudt項目Data = gudt項目Data
 
       ' mstrMemo1 of the title line is the report title. Full width and half width spaces are
@@ -1662,9 +1658,7 @@ Public Class mFrmMT2145
                      End If
                   Else
                      ' With no rows, the panel message is cleared and nothing is saved.
-                     With gobjCommDB
-                        gFrmプリント範囲.CntFP.mcntFPstrMsg = ""            'Msg初期化
-                     End With
+                     .CntFP.mcntFPstrMsg = ""            'Msg初期化
                      .CntFP.cntsubFP_Disp(5)      'Msg表示
                   End If
                End If
